@@ -208,7 +208,7 @@ Public Class clsItemList
     Private m_id As String = ""
     Private m_name As String = ""
     Private m_Checked As Boolean = False
-    Sub New(ByVal id As String, ByVal name As String, ByVal Checked As Boolean)
+    Sub New(ByVal id As String, ByVal name As String, Optional ByVal Checked As Boolean = False)
         m_id = id
         m_name = name
         m_Checked = Checked
