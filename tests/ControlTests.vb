@@ -59,6 +59,24 @@ Public Class ControlTests
         Assert.Equal("1", rbl.CODE)
         btns(2).PerformClick()
         Assert.Equal("3", rbl.CODE)
+        ' A reload replaces the buttons and checks the first one again.
+        rbl.ShowCode = 0
+        btns = rbl.Controls.OfType(Of RadioButton).ToArray
+        Assert.Equal({"1：Michael Van Canneyt", "2：Florian Klaempfl", "3：Carl-Eric Codere"}, Texts(rbl))
+        Assert.True(btns(0).Checked)
+        Assert.Equal("1", rbl.CODE)
+    End Sub
+
+    <Fact>
+    Public Sub RadioButtonList_RepeatDirectionLaysTheButtonsInOneRow()
+        Dim rbl As New cctRadioButtonListAccess With {.RepeatDirection = True}
+        Load(rbl, SQL3)
+        Dim btns = rbl.Controls.OfType(Of RadioButton).ToArray
+        Assert.Equal(3, btns.Length)
+        For i = 1 To btns.Length - 1
+            Assert.Equal(0, btns(i).Top)
+            Assert.True(btns(i).Left > btns(i - 1).Left)
+        Next
     End Sub
 
     <Fact>

@@ -19,6 +19,7 @@ Imports ZenvaVex.Database
     Private WithEvents chk As RadioButton
 
     Public Sub New()
+        InitializeComponent()
         Me.BackColor = System.Drawing.Color.LightYellow
     End Sub
 
@@ -39,6 +40,7 @@ Imports ZenvaVex.Database
 
     Private Sub msub_setValue()
         Me.SuspendLayout()
+        Me.Controls.Clear()
         Dim lp As Integer
         Dim intMojisu As Integer
         Dim intTop, intLeft As Integer
@@ -89,6 +91,7 @@ Imports ZenvaVex.Database
                 End If
                 If lp = 0 Then
                     chk.Checked = True
+                    m_intChecked = 0
                 Else
                     chk.Checked = False
                 End If
