@@ -114,4 +114,12 @@ Public Class ControlTests
             Assert.Empty(Texts(ctl))
         Next
     End Sub
+
+    <Fact>
+    Public Sub ToolboxBitmap_GivesAnImageForAllThree()
+        For Each ctl In AllThree()
+            Dim attr = ctl.GetType.GetCustomAttributes(GetType(ToolboxBitmapAttribute), False).Cast(Of ToolboxBitmapAttribute).Single
+            Assert.NotNull(attr.GetImage(ctl.GetType))
+        Next
+    End Sub
 End Class
