@@ -69,14 +69,19 @@ Public Class ControlTests
 
     <Fact>
     Public Sub RadioButtonList_RepeatDirectionLaysTheButtonsInOneRow()
-        Dim rbl As New cctRadioButtonListAccess With {.RepeatDirection = True}
-        Load(rbl, SQL3)
-        Dim btns = rbl.Controls.OfType(Of RadioButton).ToArray
-        Assert.Equal(3, btns.Length)
-        For i = 1 To btns.Length - 1
-            Assert.Equal(0, btns(i).Top)
-            Assert.True(btns(i).Left > btns(i - 1).Left)
-        Next
+        ' The e-mail labels are wider than a button's default width.
+        Dim rbl As New cctRadioButtonListAccess With {.RepeatDirection = True, .HorizontalInterval = 5, .Width = 900}
+        Load(rbl, "SELECT id, InstEmail FROM FPdev WHERE id < 4")
+        Using frm As New Form
+            frm.Controls.Add(rbl)
+            frm.Show()
+            Dim btns = rbl.Controls.OfType(Of RadioButton).ToArray
+            Assert.Equal(3, btns.Length)
+            For i = 1 To btns.Length - 1
+                Assert.Equal(0, btns(i).Top)
+                Assert.True(btns(i).Left >= btns(i - 1).Right + 5, btns(i).Left & " < " & btns(i - 1).Right & " + 5")
+            Next
+        End Using
     End Sub
 
     <Fact>

@@ -81,9 +81,9 @@ Imports ZenvaVex.Database
                 If m_blnRepeatDirection = True Then
                     chk.Top = 0
                     chk.Left = intLeft
-                    ' Width is read after Text and AutoSize are set, so it is this button's fitted
-                    ' width.
-                    intLeft += chk.Width + m_intHorizontalInterval
+                    ' Layout is suspended, so Width is still the default; PreferredSize.Width is
+                    ' this button's fitted width.
+                    intLeft += chk.PreferredSize.Width + m_intHorizontalInterval
                 Else
                     chk.Left = 0
                     chk.Top = intTop
