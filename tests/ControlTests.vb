@@ -110,11 +110,9 @@ Public Class ControlTests
 
     <Fact>
     Public Sub BlankFileOrSql_LeavesTheListEmptyInAllThree()
-        For Each ctl In AllThree()
-            Assert.Empty(Texts(Load(ctl, " ")))
-        Next
         For Each ctl As Object In AllThree()
-            ctl.SQL = SQL3
+            Assert.Empty(Texts(Load(ctl, " ")))
+            Load(ctl, SQL3)
             ctl.FNM = ""
             Assert.Empty(Texts(ctl))
         Next
