@@ -61,10 +61,14 @@ Public Class ControlTests
         Assert.Equal("3", rbl.CODE)
         ' A reload replaces the buttons and checks the first one again.
         rbl.ShowCode = 0
+        Assert.All(btns, Sub(b) Assert.True(b.IsDisposed))
         btns = rbl.Controls.OfType(Of RadioButton).ToArray
         Assert.Equal({"1：Michael Van Canneyt", "2：Florian Klaempfl", "3：Carl-Eric Codere"}, Texts(rbl))
         Assert.True(btns(0).Checked)
         Assert.Equal("1", rbl.CODE)
+        ' A reload with no rows leaves no code of the old rows behind.
+        rbl.SQL = SQL3 & " AND id > 3"
+        Assert.Throws(Of NullReferenceException)(Function() rbl.CODE)
     End Sub
 
     <Fact>

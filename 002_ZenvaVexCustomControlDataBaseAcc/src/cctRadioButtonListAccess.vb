@@ -40,7 +40,11 @@ Imports ZenvaVex.Database
 
     Private Sub msub_setValue()
         Me.SuspendLayout()
+        For Each ctlOld As Control In Me.Controls.OfType(Of Control).ToArray
+            ctlOld.Dispose()
+        Next
         Me.Controls.Clear()
+        m_strCode = Nothing
         Dim lp As Integer
         Dim intMojisu As Integer
         Dim intTop, intLeft As Integer
@@ -120,7 +124,7 @@ Imports ZenvaVex.Database
     End Function
 
     Private Function mfnc_strRET() As String
-        ' Throws if no rows have loaded yet, since m_strCode is still Nothing.
+        ' Throws before any load and after one that gave no rows, since m_strCode is then Nothing.
         Return m_strCode(m_intChecked)
     End Function
 
