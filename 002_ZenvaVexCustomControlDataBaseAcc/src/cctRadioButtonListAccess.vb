@@ -43,8 +43,8 @@ Imports ZenvaVex.Database
         For Each ctlOld As Control In Me.Controls.OfType(Of Control).ToArray
             ctlOld.Dispose()
         Next
-        Me.Controls.Clear()
         m_strCode = Nothing
+        m_intChecked = 0
         Dim lp As Integer
         Dim intMojisu As Integer
         Dim intTop, intLeft As Integer
@@ -95,7 +95,6 @@ Imports ZenvaVex.Database
                 End If
                 If lp = 0 Then
                     chk.Checked = True
-                    m_intChecked = 0
                 Else
                     chk.Checked = False
                 End If
