@@ -27,7 +27,7 @@ Public Class cctCheckedListBoxAccess
     Dim m_blnChecked() As Boolean                  '選択されているかどうか
 
     Public Sub New()
-        MyBase.new()
+        MyBase.New()
         Me.BackColor = System.Drawing.Color.LightYellow
     End Sub
 

@@ -51,8 +51,8 @@ Imports ZenvaVex.Database
     '******************************************************************************
     Private Sub msub_setValue()
         Dim i As Integer                  '行　（レコード番号）
-        Dim C1 As String = ""
-        Dim C2 As String = ""
+        Dim strCode As String = ""
+        Dim strValue As String = ""
         Dim intMaxLen As Integer = 0
         Dim objDT As DataTable
         Dim objDR As DataRow
@@ -76,24 +76,24 @@ Imports ZenvaVex.Database
             End If
             For i = 0 To Me.m_intControlCNT
                 objDR = objDT.Rows(i)
-                C1 = objDR.Item(0).ToString.Trim
+                strCode = objDR.Item(0).ToString.Trim
                 ' These arrays are only grown, never shrunk, so entries from a longer earlier load
                 ' remain. They are never read, because only indices below Items.Count are used.
                 ReDim Preserve Me.m_strCode(i)
                 ReDim Preserve Me.m_blnChecked(i)
-                Me.m_strCode(i) = C1
+                Me.m_strCode(i) = strCode
                 ' Column 0 is the code and column 1 is the text, so the query must return at least
                 ' two columns.
                 If Me.m_intShowCode = -1 Then
-                    C2 = objDR.Item(1).ToString.Trim
+                    strValue = objDR.Item(1).ToString.Trim
                 Else
                     ' Pad the code with spaces up to intMaxLen bytes so the "：" lines up. For
                     ' example, with intMaxLen 4, code "A1" (2 bytes) gets 2 spaces and "あ" (2
                     ' bytes) also gets 2. A positive ShowCode is used as the width as-is, so it
                     ' must not be smaller than any code's byte count.
-                    C2 = C1 & Space(intMaxLen - LenB(C1)) & "：" & objDR.Item(1).ToString.Trim
+                    strValue = strCode & Space(intMaxLen - LenB(strCode)) & "：" & objDR.Item(1).ToString.Trim
                 End If
-                objCI = New clsItemList(C1, C2)
+                objCI = New clsItemList(strCode, strValue)
                 Me.Items.Add(objCI)
                 objDR = Nothing
             Next
@@ -121,16 +121,16 @@ Imports ZenvaVex.Database
     '******************************************************************************
     Private Function mfnc_strRET() As String
         Dim i As Integer = 0
-        Dim strREt As String = ""
+        Dim strRet As String = ""
 
         For i = 0 To Me.Items.Count - 1
             If Me.GetSelected(i) = True Then
                 ' Index i matches m_strCode because items were added in row order.
-                strREt = strREt & "," & Me.m_strCode(i)
+                strRet = strRet & "," & Me.m_strCode(i)
             End If
         Next
         ' Drop the leading comma. The result is "" when nothing is selected.
-        Return Mid(strREt, 2)
+        Return Mid(strRet, 2)
     End Function
 
 #Region "プロパティ"

@@ -16,7 +16,7 @@ Imports ZenvaVex.Database
 
     Private m_strReturnCode As String
 
-    Private WithEvents chk As RadioButton
+    Private WithEvents rdo As RadioButton
 
     Public Sub New()
         InitializeComponent()
@@ -28,14 +28,14 @@ Imports ZenvaVex.Database
         If m_strFNM.Trim = "" Then Return Nothing
         If m_strSQL.Trim = "" Then Return Nothing
 
-        Dim accSQL As ZenvaVex.Database.conAccess
+        Dim objacs As conAccess
         If m_strPWD = "" Then
-            accSQL = New conAccess(m_strFNM, False)
+            objacs = New conAccess(m_strFNM, False)
         Else
-            accSQL = New conAccess(m_strFNM, m_strPWD, False)
+            objacs = New conAccess(m_strFNM, m_strPWD, False)
         End If
 
-        Return accSQL.gfnc_getDataTable(m_strSQL)
+        Return objacs.gfnc_getDataTable(m_strSQL)
     End Function
 
     Private Sub msub_setValue()
@@ -67,11 +67,11 @@ Imports ZenvaVex.Database
             For lp = 0 To iobjTable.Rows.Count - 1
                 ReDim Preserve m_strCode(lp)
                 m_strCode(lp) = iobjTable.Rows(lp).Item(0).ToString.Trim
-                chk = New System.Windows.Forms.RadioButton
-                Me.Controls.Add(chk)
-                AddHandler chk.Click, AddressOf btn_Click
+                rdo = New System.Windows.Forms.RadioButton
+                Me.Controls.Add(rdo)
+                AddHandler rdo.Click, AddressOf btn_Click
                 ' btn_Click stores this row index, and CODE uses it to pick from m_strCode.
-                chk.Tag = lp
+                rdo.Tag = lp
                 If m_intShowCode = -1 Then
                     stDispSTR = iobjTable.Rows(lp).Item(1).ToString.Trim
                 Else
@@ -80,23 +80,23 @@ Imports ZenvaVex.Database
                     ' throw.
                     stDispSTR = m_strCode(lp) & Space(intMojisu - LenB(m_strCode(lp))) & "：" & iobjTable.Rows(lp).Item(1).ToString.Trim
                 End If
-                chk.Text = stDispSTR
-                chk.AutoSize = True
+                rdo.Text = stDispSTR
+                rdo.AutoSize = True
                 If m_blnRepeatDirection = True Then
-                    chk.Top = 0
-                    chk.Left = intLeft
+                    rdo.Top = 0
+                    rdo.Left = intLeft
                     ' Layout is suspended, so Width is still the default; PreferredSize.Width is
                     ' this button's fitted width.
-                    intLeft += chk.PreferredSize.Width + m_intHorizontalInterval
+                    intLeft += rdo.PreferredSize.Width + m_intHorizontalInterval
                 Else
-                    chk.Left = 0
-                    chk.Top = intTop
-                    intTop += chk.Height + m_intVerticalInterval
+                    rdo.Left = 0
+                    rdo.Top = intTop
+                    intTop += rdo.Height + m_intVerticalInterval
                 End If
                 If lp = 0 Then
-                    chk.Checked = True
+                    rdo.Checked = True
                 Else
-                    chk.Checked = False
+                    rdo.Checked = False
                 End If
             Next
             m_intControlCNT = iobjTable.Rows.Count - 1
